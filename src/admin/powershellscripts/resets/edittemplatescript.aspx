@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="edittemplatescript.aspx.vb" Inherits="admin_powershellscripts_resets_edittemplatescript" ViewStateEncryptionMode="Always" %>
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="admin_powershellscripts_resets_edittemplatescript" ViewStateEncryptionMode="Always" %>
 
 <!DOCTYPE html>
 
