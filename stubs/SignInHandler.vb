@@ -23,7 +23,10 @@ Public Class SignInHandler
         End If
         context.Session("UserID") = context.Request("UserID")
         context.Session("PassiveNode") = context.Request("PassiveNode") = "True"
-        If Not String.IsNullOrEmpty(context.Request("ReturnURL")) Then context.Response.Redirect(context.Request("ReturnURL"), False)
-        context.Response.Write("Signed in as user " & HttpUtility.HtmlEncode(context.Request("UserID")) & ".")
+        If String.IsNullOrEmpty(context.Request("ReturnURL")) Then
+            context.Response.Write("Signed in as user " & HttpUtility.HtmlEncode(context.Request("UserID")) & ".")
+        Else
+            context.Response.Redirect(context.Request("ReturnURL"), False)
+        End If
     End Sub
 End Class

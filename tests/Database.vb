@@ -27,4 +27,20 @@ Public Module Database
         Return If(Scalar("SELECT group_concat(Command) FROM (SELECT Command FROM ScriptCommands WHERE ScriptID = " & ScriptID & " ORDER BY OrderIndex)"), "").ToString()
     End Function
 
+    Public Const EditorPath As String = "/admin/powershellscripts/resets/edittemplatescript.aspx?ScriptID="
+
+    ''' <summary>A browser signed in as user 1, a security administrator for scripts.</summary>
+    Public Function Admin(Optional ByVal PassiveNode As Boolean = False) As Browser
+        Scalar("INSERT OR IGNORE INTO SecurityAdminRoles VALUES ('1', 'PS PowerShell Scripts')")
+        Return New Browser("1", PassiveNode)
+    End Function
+
+    ''' <summary>Admin's browser on the editor of a new script with the given commands.</summary>
+    Public Function OpenEditor(ByRef ScriptID As String, ByVal ParamArray Commands As String()) As Browser
+        ScriptID = NewScript(Commands)
+        Dim Browser As Browser = Admin()
+        Browser.Open(EditorPath & ScriptID)
+        Return Browser
+    End Function
+
 End Module

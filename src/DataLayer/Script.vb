@@ -28,6 +28,10 @@ Namespace Passwordstate
             Common.Execute("INSERT INTO ScriptCommands (ScriptID, OrderIndex, Command, WaitForOutput, Comment) SELECT @p0, IFNULL(MAX(OrderIndex) + 1, 0), @p1, @p2, @p3 FROM ScriptCommands WHERE ScriptID = @p0", ScriptID, Command, WaitForOutput, Comment)
         End Sub
 
+        Public Shared Sub UpdateScriptCommand(ByVal ScriptCommandID As String, ByVal Command As String, ByVal WaitForOutput As String, ByVal Comment As String)
+            Common.Execute("UPDATE ScriptCommands SET Command = @p1, WaitForOutput = @p2, Comment = @p3 WHERE ScriptCommandID = @p0", ScriptCommandID, Command, WaitForOutput, Comment)
+        End Sub
+
         Public Shared Sub DeleteScriptCommand(ByVal ScriptCommandID As String)
             Common.Execute("DELETE FROM ScriptCommands WHERE ScriptCommandID = @p0", ScriptCommandID)
         End Sub

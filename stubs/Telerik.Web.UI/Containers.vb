@@ -114,7 +114,7 @@ Public Class RadTabStrip
     Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
         For i As Integer = 0 To Tabs.Count - 1
             writer.AddAttribute(HtmlTextWriterAttribute.Href, Page.ClientScript.GetPostBackClientHyperlink(Me, i.ToString()))
-            If i = SelectedIndex Then writer.AddAttribute(HtmlTextWriterAttribute.Class, "rtsSelected")
+            If i = SelectedIndex Then writer.AddStyleAttribute(HtmlTextWriterStyle.FontWeight, "bold")
             writer.AddStyleAttribute(HtmlTextWriterStyle.Padding, "4px 12px")
             writer.RenderBeginTag(HtmlTextWriterTag.A)
             writer.WriteEncodedText(Tabs(i).Text)

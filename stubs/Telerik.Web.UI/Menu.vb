@@ -72,6 +72,7 @@ Public Class RadMenu
             Else
                 writer.AddStyleAttribute(HtmlTextWriterStyle.Color, "gray")
             End If
+            writer.AddStyleAttribute(HtmlTextWriterStyle.WhiteSpace, "nowrap")
             writer.AddStyleAttribute(HtmlTextWriterStyle.MarginRight, "8px")
             writer.RenderBeginTag(If(Items(i).Enabled, HtmlTextWriterTag.A, HtmlTextWriterTag.Span))
             writer.WriteEncodedText(Items(i).Text)

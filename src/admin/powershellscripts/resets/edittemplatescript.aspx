@@ -41,6 +41,10 @@
                     $find("<%= RadAjaxManager1.ClientID %>").ajaxRequest("Rebind");
                 }
             }
+            function OpenEditCommandWindow(ScriptCommandID) {
+                var url = 'editcommand.aspx' + location.search + '&ScriptCommandID=' + ScriptCommandID;
+                if (!window.open(url, 'EditCommand', 'width=800,height=260')) location.href = url; // pop-up blocked
+            }
         </script>
     </telerik:RadCodeBlock>
 </head>
