@@ -8,7 +8,6 @@ Public Class GridColumn
     Public Property HeaderText As String
     Public Property Visible As Boolean = True
     <PersistenceMode(PersistenceMode.InnerProperty)> Public ReadOnly Property ItemStyle As New TableItemStyle
-    <PersistenceMode(PersistenceMode.InnerProperty)> Public ReadOnly Property HeaderStyle As New TableItemStyle
     <PersistenceMode(PersistenceMode.InnerProperty), TemplateContainer(GetType(GridDataItem))> Public Property ItemTemplate As ITemplate
 End Class
 
