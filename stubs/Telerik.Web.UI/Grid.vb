@@ -196,12 +196,12 @@ Public Class RadGrid
             writer.RenderEndTag()
         Next
         writer.RenderEndTag()
+        If ClientSettings.AllowRowsDragDrop Then Page.ClientScript.GetPostBackEventReference(Me, "")
         For Each Item As GridDataItem In Items
             For c As Integer = 0 To Columns.Count - 1
                 Item.Cells(c).Visible = Columns(c).Visible
             Next
             If ClientSettings.AllowRowsDragDrop Then
-                Page.ClientScript.GetPostBackEventReference(Me, "")
                 Item.Attributes("draggable") = "true"
                 Item.Attributes("ondragstart") = "event.dataTransfer.setData('text', '" & Item.ItemIndex & "');"
                 Item.Attributes("ondragover") = "event.preventDefault();"

@@ -50,7 +50,8 @@ Public Class RadMenu
     End Sub
 
     Protected Overrides Function SaveViewState() As Object
-        Return New Object() {MyBase.SaveViewState(), AllItems().Select(Function(i) i.Value).ToArray(), AllItems().Select(Function(i) i.Enabled).ToArray()}
+        Dim Items As List(Of RadMenuItem) = AllItems()
+        Return New Object() {MyBase.SaveViewState(), Items.Select(Function(i) i.Value).ToArray(), Items.Select(Function(i) i.Enabled).ToArray()}
     End Function
 
     Protected Overrides Sub LoadViewState(ByVal savedState As Object)
