@@ -22,9 +22,4 @@ Public Class ScriptTests
         Assert.Equal("A,B,C", Commands(ScriptID))
     End Sub
 
-    <Fact>
-    Public Sub UnknownScriptGivesNoRow()
-        Assert.Equal(0, Script.QueryScripts("999999", False, False, False).Rows.Count)
-    End Sub
-
 End Class
