@@ -43,7 +43,7 @@ Public Class admin_powershellscripts_resets_editcommand
             RadAjaxManager1.Alert("Please specify values for 'Command' and 'Wait for Output'")
         Else
             Script.UpdateScriptCommand(Request.QueryString("ScriptCommandID"), TemplateCommand.Text, TemplateWaitForOutput.Text, TemplateComment.Text)
-            ScriptManager.RegisterStartupScript(Me, Me.[GetType](), "CloseWindow", "CloseWindow(true);", True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", "CloseWindow(true);", True)
         End If
 
     End Sub

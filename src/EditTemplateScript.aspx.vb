@@ -94,7 +94,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
         DT = Script.QueryScripts(Request.QueryString("ScriptID"), False, False, False)
 
         If DT.Rows.Count = 0 Then
-            System.Web.HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod.Name.ToString()
+            System.Web.HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod.Name
             ' The redirect is queued without ending the response, so DT.Dispose and the rest of
             ' Page_Load still run for a missing script.
             Response.Redirect("/error/recordnotfound.aspx", False)
@@ -129,7 +129,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
     Protected Sub RadMenu1_ItemClick(sender As Object, e As Telerik.Web.UI.RadMenuEventArgs)
 
         ' ItemDataBound sets each menu item's Value to the ID alone, so IDs(0) holds the whole ID.
-        Dim IDs As String() = e.Item.Value.ToString().Split(CType("¿", Char))
+        Dim IDs As String() = e.Item.Value.Split("¿"c)
         Dim menuText As String = e.Item.Text
 
         If menuText = "Edit Command" Then
@@ -138,7 +138,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
 
             ' The ID is placed unquoted inside the JavaScript call.
             Dim Retval As String = "OpenEditCommandWindow(" & ScriptCommandID & ");"
-            ScriptManager.RegisterStartupScript(Me, Me.[GetType](), "OpenEditCommandWindow", Retval.ToString(), True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "OpenEditCommandWindow", Retval, True)
 
         ElseIf menuText = "Delete" Then
 
@@ -151,7 +151,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
 
     Protected Sub RadMenu2_ItemClick(sender As Object, e As Telerik.Web.UI.RadMenuEventArgs)
 
-        Dim IDs As String() = e.Item.Value.ToString().Split(CType("¿", Char))
+        Dim IDs As String() = e.Item.Value.Split("¿"c)
         Dim menuText As String = e.Item.Text
 
         If menuText = "Delete" Then
@@ -276,7 +276,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
                         RadGrid1.Rebind()
 
                         Dim Retval As String = "displayPopupMessage('Script Commands Successfully Reordered.');"
-                        ScriptManager.RegisterStartupScript(Me, Me.[GetType](), "runJavaScript", Retval.ToString(), True)
+                        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", Retval, True)
                     End If
                 End If
 
