@@ -88,8 +88,7 @@ Public Class admin_powershellscripts_resets_edittemplatescript
 
     Public Sub PopulateFields()
 
-        Dim DT As New DataTable
-        Dim UserAccountType As String = ""
+        Dim DT As DataTable
 
         DT = Script.QueryScripts(Request.QueryString("ScriptID"), False, False, False)
 
@@ -168,12 +167,10 @@ Public Class admin_powershellscripts_resets_edittemplatescript
             Dim RadMenu1 As RadMenu = DirectCast(e.Item.FindControl("RadMenu1"), RadMenu)
             ' ScriptCommandID must be listed among the grid's data keys, or this lookup fails;
             ' ItemIndex selects the key entry for this row.
-            Dim ID As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("ScriptCommandID").ToString()
+            Dim ScriptCommandID As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("ScriptCommandID").ToString()
 
-            Dim StandardID As String = ID
-
-            RadMenu1.FindItemByText("Edit Command").Value = StandardID
-            RadMenu1.FindItemByText("Delete").Value = StandardID
+            RadMenu1.FindItemByText("Edit Command").Value = ScriptCommandID
+            RadMenu1.FindItemByText("Delete").Value = ScriptCommandID
 
             ' On a passive node the row menu items are disabled, so edits and deletes cannot be
             ' started from the grid.
@@ -191,11 +188,9 @@ Public Class admin_powershellscripts_resets_edittemplatescript
         If TypeOf e.Item Is GridDataItem Then
             Dim RadMenu2 As RadMenu = DirectCast(e.Item.FindControl("RadMenu2"), RadMenu)
             ' ScriptConditionID must be listed among the grid's data keys.
-            Dim ID As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("ScriptConditionID").ToString()
+            Dim ScriptConditionID As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("ScriptConditionID").ToString()
 
-            Dim StandardID As String = ID
-
-            RadMenu2.FindItemByText("Delete").Value = StandardID
+            RadMenu2.FindItemByText("Delete").Value = ScriptConditionID
 
             If Session("PassiveNode") = True Then
                 RadMenu2.FindItemByText("Delete").Enabled = False
